@@ -113,6 +113,7 @@ Public Class CBrowseForSQLServer
             ' With nothing selected and the box blank, OK still clears bCancel and returns the
             ' name already held, which is empty by default.
             If btnSQLServerName.Text.Trim() <> String.Empty Then
+                m_browseforsqlserverresult.nLocalServer = False
                 m_browseforsqlserverresult.strServerName = btnSQLServerName.Text
             End If
         End If
@@ -147,7 +148,7 @@ Public Class CBrowseForSQLServer
         Me.Cursor = Cursors.WaitCursor
         Dim Browse As New XtrafrmBrowseNetworkPlace
 
-        Browse.Location = New Point(Top + CInt(Width / 2), Location.Y)
+        Browse.Location = New Point(Left + CInt(Width / 2), Location.Y)
 
         Browse.ShowDialog()
 
