@@ -15,6 +15,7 @@ Public Class CBrowseForSQLServer
 
         o.StartPosition = FormStartPosition.CenterScreen
         o.ShowDialog()
+        o.Dispose()
 
         Return o.m_browseforsqlserverresult
 
@@ -85,6 +86,7 @@ Public Class CBrowseForSQLServer
                     Next
                 End If
             End If
+            Inst_Key.Close()
         End If
     End Sub
 
@@ -167,6 +169,7 @@ Public Class CBrowseForSQLServer
         Else
             btnSQLServerName.Text = String.Empty
         End If
+        Browse.Dispose()
     End Sub
 
     Private Sub lsLocalServer_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lsLocalServer.SelectedIndexChanged
