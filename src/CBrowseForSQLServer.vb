@@ -31,7 +31,7 @@ Public Class CBrowseForSQLServer
 
     End Sub
 
-    Private Sub XtraFrmBrowseForSQLServer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub CBrowseForSQLServer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.LookAndFeel.SkinName = General.g_strSkinName
         Me.LookAndFeel.UseDefaultLookAndFeel = False
 
