@@ -10,14 +10,14 @@ Public Class CBrowseForSQLServer
     ''' closing with the title-bar button reads the same as Cancel.
     ''' </summary>
     Public Shared Function BrowseForSQLServer() As BrowseForSqlServerResult
-        Dim o As New CBrowseForSQLServer
-        o.WindowState = FormWindowState.Normal
+        Dim dialog As New CBrowseForSQLServer
+        dialog.WindowState = FormWindowState.Normal
 
-        o.StartPosition = FormStartPosition.CenterScreen
-        o.ShowDialog()
-        o.Dispose()
+        dialog.StartPosition = FormStartPosition.CenterScreen
+        dialog.ShowDialog()
+        dialog.Dispose()
 
-        Return o.m_browseforsqlserverresult
+        Return dialog.m_browseforsqlserverresult
 
     End Function
 
