@@ -66,12 +66,10 @@ Public Class CBrowseForSQLServer
 
     Private Sub getLocalSqlServerInstance()
         Dim Inst_Key As RegistryKey
-        Dim sKey As String
-        sKey = General.GetSQLServerRegistryPath()
 
         ' OpenSubKey returns Nothing when the key is absent. In that case the local list stays
         ' empty.
-        Inst_Key = Registry.LocalMachine.OpenSubKey(sKey)
+        Inst_Key = Registry.LocalMachine.OpenSubKey(General.GetSQLServerRegistryPath())
         If Not Inst_Key Is Nothing Then
             Dim sKeyValue As String() = Inst_Key.GetValue("InstalledInstances")
             If Not sKeyValue Is Nothing Then
